@@ -2,12 +2,12 @@ Imports System.Web.Services.WebService
 
 ' A basic class with a method that is exposed as COM Automation
 
-<ComClass("f5dcfb08-7a83-4501-bd89-03e38cad819c", "8a313e0b-60e5-4ff4-8a7d-e7b1582eec71", "fe55f7d8-691f-4c76-968a-37019fa9bb53")>
+<ComClass(BririTra.ClassId, BririTra.InterfaceId, BririTra.EventsId)>
 Public Class BririTra
 
     ''' <summary>
-    ''' These must stay equal to the GUIDs in the ComClass attribute, because changing either alters
-    ''' the COM identity that registered clients use.
+    ''' The ComClass attribute takes its GUIDs from these. Changing one alters the COM identity that
+    ''' registered clients use.
     ''' </summary>
     Public Const ClassId As String = "f5dcfb08-7a83-4501-bd89-03e38cad819c"
     Public Const InterfaceId As String = "8a313e0b-60e5-4ff4-8a7d-e7b1582eec71"
