@@ -22,15 +22,13 @@ Public Class BririTra
     ''' SOAP faults reach the COM caller as exceptions.
     ''' </summary>
     Public Function GetLatestPatch(ByVal strProduct As String) As String
-        Dim obj As New localhost.Service
-        Dim strReturnValue As String = obj.GetLatestPatch(strProduct)
-        Return strReturnValue
+        Dim proxy As New localhost.Service
+        Return proxy.GetLatestPatch(strProduct)
     End Function
 
     Public Function insertRecord(ByVal strAlvavioSno As String, ByVal strGoldMineUsername As String, ByVal strFullname As String, ByVal strGoldMineSno As String, ByVal strOpenMode As String, ByVal strProduct As String) As Integer
-        Dim obj As New localhost.Service
-        Dim strReturnValue As Integer = obj.insertRecord(strAlvavioSno, strGoldMineUsername, strFullname, strGoldMineSno, strOpenMode, strProduct)
-        Return strReturnValue
+        Dim proxy As New localhost.Service
+        Return proxy.insertRecord(strAlvavioSno, strGoldMineUsername, strFullname, strGoldMineSno, strOpenMode, strProduct)
     End Function
 
 End Class
