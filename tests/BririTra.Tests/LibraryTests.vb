@@ -4,15 +4,12 @@
 Public Class LibraryTests
 
     ''' <summary>
-    ''' Stands in for the config file: the proxy's constructor reads the application setting.
+    ''' Sets the application setting in place of a config file, then builds a proxy, whose
+    ''' constructor reads it.
     ''' </summary>
-    Friend Shared Sub SetServiceSetting(ByVal url As String)
-        Dim settings As ApplicationSettingsBase = GetType(BririTra).Assembly.GetType("BririTra.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        settings("MMPng_localhost_Service") = url
-    End Sub
-
     Private Shared Function NewService(ByVal settingUrl As String) As localhost.Service
-        SetServiceSetting(settingUrl)
+        Dim settings As ApplicationSettingsBase = GetType(BririTra).Assembly.GetType("BririTra.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings("MMPng_localhost_Service") = settingUrl
         Return New localhost.Service
     End Function
 
